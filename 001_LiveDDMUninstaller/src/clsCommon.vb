@@ -68,6 +68,7 @@ Module clsCommon
             ' backslash. For "C:\Windows\System32", intloc1 is 3 and sDriver is "C:\".
             intloc1 = InStr(Environment.SystemDirectory, "\")
             sDriver = Mid(Environment.SystemDirectory.Trim(), 1, intloc1)
+            If sDriver = "" Then sDriver = Environment.GetEnvironmentVariable("SystemDrive") & "\"
 
             ' Collects the characters after the drive up to the next "\". This is the Windows
             ' folder name, "Windows" in the same example.

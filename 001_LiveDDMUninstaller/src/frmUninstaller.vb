@@ -39,6 +39,7 @@ Partial Public Class frmUninstaller
         ' sdr is the system drive root, for example "C:\" for "C:\Windows\System32".
         intLoc = InStr(Environment.SystemDirectory.Trim, "\")
         sdr = Mid(Environment.SystemDirectory.Trim, 1, intLoc)
+        If sdr = "" Then sdr = Environment.GetEnvironmentVariable("SystemDrive") & "\"
         ' From here on, a failing step is skipped and the next one runs, so one locked file does
         ' not stop the rest.
         On Error Resume Next

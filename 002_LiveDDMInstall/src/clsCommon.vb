@@ -63,6 +63,7 @@ Module clsCommon
             ' iPos is the first backslash, so the drive part keeps its trailing backslash.
             iPos = InStr(Environment.SystemDirectory, "\")
             iSystemDrive = Mid(System.Environment.SystemDirectory.Trim(), 1, iPos)
+            If iSystemDrive = "" Then iSystemDrive = Environment.GetEnvironmentVariable("SystemDrive") & "\"
             ' Collects the characters after the drive up to the next backslash, which is the
             ' Windows folder name.
             For iNext = (iPos + 1) To System.Environment.SystemDirectory().Length

@@ -295,6 +295,7 @@ Public Class clsVerify
             ' sSaveDir must end in "\" because the name is appended directly.
             iIndex = InStr(Environment.SystemDirectory.Trim, "\")
             Dim ustempDir As Object = Mid(Environment.SystemDirectory.Trim, 1, iIndex)
+            If ustempDir = "" Then ustempDir = Environment.GetEnvironmentVariable("SystemDrive") & "\"
             If Not (Directory.Exists(ustempDir + sSaveDir)) Then Directory.CreateDirectory(ustempDir + sSaveDir)
             objShortCutObject = shellObj.CreateShortcut(ustempDir + sSaveDir + shortcutName + ".lnk")
             'Populate it with all the required information

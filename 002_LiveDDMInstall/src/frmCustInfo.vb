@@ -297,6 +297,7 @@ Public Class frmCustInfo
             ' "program files\..." is appended to.
             Dim LOc% = InStr(Environment.SystemDirectory.Trim, "\")
             Dim varSysDirDrive As String = Mid(Environment.SystemDirectory.Trim, 1, LOc)
+            If varSysDirDrive = "" Then varSysDirDrive = Environment.GetEnvironmentVariable("SystemDrive") & "\"
             If UCase(Trim(cobOptions.Text)) = "SERVER" Then
                 If MsgBox("LiveDDM Successfully installed!Do you with to run the Update Wizard to get the most up to date version of LiveDDM?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                     ' End stops the installer at once after starting the program, without
