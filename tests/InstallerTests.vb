@@ -96,11 +96,11 @@ Public Class InstallerTests
         Assert.Equal("LiveDDM", addRemove.GetValue("DisplayName"))
         Assert.Equal(clsCommon.GetFolderPath("SYSTEM32") & "\LiveDDMUninstaller.exe", addRemove.GetValue("UninstallString"))
 
-        Using uninstaller As New LiveDDMUninstaller.frmUninstaller(), answers As New MessageBoxes()
+        Using uninstaller As New LiveDDMUninstaller.frmUninstaller()
             uninstaller.Show()
             uninstaller.btUninstall.PerformClick()
-            Assert.Equal("Uninstall all LiveDDM files and registry keys!", answers.Shown.Last())
         End Using
+        Assert.Equal("Uninstall all LiveDDM files and registry keys!", boxes.Shown.Last())
         Assert.False(Directory.Exists(clsCommon.GetFolderPath("LIVEDDM")))
         Assert.Null(Registry.CurrentUser.OpenSubKey("software\VB and VBA Program Settings\liveDDM"))
         Assert.Null(Registry.LocalMachine.OpenSubKey("software\microsoft\windows\currentversion\uninstall\LiveDDM"))
