@@ -105,4 +105,50 @@ Public Class InstallerTests
         Assert.Null(Registry.CurrentUser.OpenSubKey("software\VB and VBA Program Settings\liveDDM"))
         Assert.Null(Registry.LocalMachine.OpenSubKey("software\microsoft\windows\currentversion\uninstall\LiveDDM"))
     End Sub
+    <Fact>
+    Public Sub ManifestEntriesFollowTheirUpdateIdAndFlags()
+        Dim source As String = drive & "/source"
+        Dim system32 As String = clsCommon.GetFolderPath("SYSTEM32")
+        Dim newer As String = AppDomain.CurrentDomain.BaseDirectory & "System.Memory.dll"
+        Dim older As String = AppDomain.CurrentDomain.BaseDirectory & "xunit.core.dll"
+        Directory.CreateDirectory(source)
+        For Each name As String In {"replaced.dll", "pinned.dll", "shared.dll"}
+            File.Copy(newer, source & "/" & name)
+        Next
+        File.WriteAllText(source & "/same.txt", "new")
+        File.Copy(older, system32 & "replaced.dll")
+        File.Copy(older, system32 & "pinned.dll")
+        File.WriteAllText(system32 & "same.txt", "old")
+        Registry.CurrentUser.CreateSubKey("software\VB and VBA Program Settings\liveDDM\Settings").SetValue("servername", "mine")
+        File.WriteAllText(source & "/m.xml", "<m>" &
+            "<f UpdateID=""0"" FileName="""" Directory=""LIVEDDM"" c4=""False"" c5=""False""/>" &
+            "<f UpdateID=""1"" FileName=""replaced.dll"" Directory=""SYSTEM32"" c4=""True"" c5=""False""/>" &
+            "<f UpdateID=""1"" FileName=""pinned.dll"" Directory=""SYSTEM32"" c4=""False"" c5=""True""/>" &
+            "<f UpdateID=""1"" FileName=""same.txt"" Directory=""SYSTEM32"" c4=""False"" c5=""False""/>" &
+            "<f UpdateID=""2"" FileName=""servername"" Directory=""(local)"" c4=""False"" c5=""False""/>" &
+            "<f UpdateID=""2"" FileName=""dbname"" Directory=""LiveDDM"" c4=""False"" c5=""False""/>" &
+            "<f UpdateID=""3"" FileName=""shared.dll"" Directory=""SYSTEM32"" c4=""False"" c5=""False""/></m>")
+
+        form.InstallFiles(source, "m.xml", "0")
+
+        Assert.Empty(boxes.Shown)
+        Assert.True(Directory.Exists(clsCommon.GetFolderPath("LIVEDDM")))
+        Assert.Equal(File.ReadAllBytes(newer), File.ReadAllBytes(system32 & "replaced.dll"))
+        Assert.Equal(File.ReadAllBytes(older), File.ReadAllBytes(system32 & "pinned.dll"))
+        Assert.Equal("old", File.ReadAllText(system32 & "same.txt"))
+        Dim settings As RegistryKey = Registry.CurrentUser.OpenSubKey("software\VB and VBA Program Settings\liveDDM\Settings")
+        Assert.Equal({"mine", "LiveDDM"}, {settings.GetValue("servername"), settings.GetValue("dbname")})
+        Assert.False(File.Exists(system32 & "shared.dll"))
+
+        form.InstallFiles(source, "m.xml", "1")
+        Assert.True(File.Exists(system32 & "shared.dll"))
+    End Sub
+
+    <Fact>
+    Public Sub MissingManifestIsReportedThroughTheFailureFlag()
+        clsCommon.sLiveDDMBZ = False
+        form.InstallFiles(drive, "none.xml", "0")
+        Assert.True(clsCommon.sLiveDDMBZ)
+        Assert.Contains("none.xml", boxes.Shown.Single())
+    End Sub
 End Class
