@@ -1,9 +1,9 @@
 #!/usr/bin/env bash
 # bash run.sh test | installer | uninstaller
 #   test: builds everything and runs the tests; installer, uninstaller: builds and starts it.
-# As root, in a private network namespace where loopback is the only address, with vsftpd on
-# 127.0.0.1:21 standing for the vendor's FTP server, under Mono with MONO_IOMAP=all, on DISPLAY
-# (Xvfb when it is unset). The programs see run/drive as the system drive (SystemDrive) and
+# As root, in private network and host name namespaces (loopback the only address, the machine
+# name upper case as on Windows), with vsftpd on 127.0.0.1:21 standing for the vendor's FTP
+# server, under Mono with MONO_IOMAP=all, on DISPLAY (Xvfb when it is unset). The programs see run/drive as the system drive (SystemDrive) and
 # run/hklm as HKEY_LOCAL_MACHINE; the installer gets the SQL Server stand-in (instance LIVEDDM,
 # catalogue in run/sql). The tests use folders of their own and start their own stand-in.
 set -eu
@@ -13,9 +13,10 @@ case "${1:-}" in test | installer | uninstaller) ;; *) echo "usage: bash run.sh 
 if [ -z "${LIVEDDM_NETNS:-}" ]; then
   dotnet build LiveDDM.slnx -nologo -v q
   grep -q ' ftp.vendor.example$' /etc/hosts || echo '127.0.0.1 ftp.vendor.example' >> /etc/hosts
-  LIVEDDM_NETNS=1 exec unshare -n bash "$0" "$1"
+  LIVEDDM_NETNS=1 exec unshare -n -u bash "$0" "$1"
 fi
 ip link set lo up
+hostname "$(hostname | tr '[:lower:]' '[:upper:]')" # as Windows gives its machine names
 work=$(mktemp -d)
 mkdir -p "$work/empty" "$work/home" "$work/hklm"
 printf 'listen=YES\nlisten_address=127.0.0.1\nlisten_port=21\nanonymous_enable=YES\nseccomp_sandbox=NO\nbackground=YES\nsecure_chroot_dir=%s\n' "$work/empty" > "$work/vsftpd.conf"
