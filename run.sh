@@ -30,7 +30,7 @@ fi
 export MONO_IOMAP=all
 if [ "$1" = test ]; then
   cd tests/bin/Debug/net48
-  HOME="$work/home" MONO_REGISTRY_PATH="$work/hklm" mono xunit.console.exe LiveDDM.Tests.dll -parallel none -appdomains denied -noshadow
+  TMPDIR="$work" HOME="$work/home" MONO_REGISTRY_PATH="$work/hklm" mono xunit.console.exe LiveDDM.Tests.dll -parallel none -appdomains denied -noshadow
   exit
 fi
 export SystemDrive=$top/run/drive MONO_REGISTRY_PATH=$top/run/hklm

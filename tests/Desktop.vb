@@ -1,11 +1,14 @@
 Imports System.Reflection
 
-' Test helpers. A fresh folder stands for the system drive (SystemDrive), as in the README start.
+' Test helpers. A fresh folder stands for the system drive (SystemDrive), as in the README start,
+' and the registry is cleared of what an earlier test installed.
 Public Module Desktop
     Public Function NewDrive() As String
         Dim drive As String = Path.Combine(Path.GetTempPath(), "liveddm-" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(Path.Combine(drive, "SYSTEM32"))
         Environment.SetEnvironmentVariable("SystemDrive", drive)
+        Registry.CurrentUser.DeleteSubKeyTree("software\VB and VBA Program Settings", False)
+        Registry.LocalMachine.DeleteSubKeyTree("software\microsoft\windows\currentversion\uninstall\LiveDDM", False)
         Registry.LocalMachine.CreateSubKey("software\microsoft\windows\currentversion\uninstall").Close()
         Return drive
     End Function
