@@ -21,7 +21,7 @@ work=$(mktemp -d)
 mkdir -p "$work/empty" "$work/home" "$work/hklm"
 printf 'listen=YES\nlisten_address=127.0.0.1\nlisten_port=21\nanonymous_enable=YES\nseccomp_sandbox=NO\nbackground=YES\nsecure_chroot_dir=%s\n' "$work/empty" > "$work/vsftpd.conf"
 vsftpd "$work/vsftpd.conf"
-trap 'kill $(jobs -p) 2> /dev/null; pkill -f "vsftpd $work/vsftpd.conf"; rm -rf "$work"' EXIT
+trap 'kill $(jobs -p) 2> /dev/null || true; pkill -f "vsftpd $work/vsftpd.conf"; rm -rf "$work"' EXIT
 if [ -z "${DISPLAY:-}" ]; then
   Xvfb -displayfd 3 -screen 0 1024x768x24 3> "$work/display" 2> /dev/null &
   while [ ! -s "$work/display" ]; do sleep 0.1; done
