@@ -12,10 +12,6 @@ Public Module Desktop
         Registry.LocalMachine.CreateSubKey("software\microsoft\windows\currentversion\uninstall").Close()
         Return drive
     End Function
-
-    Public Function Find(Of T As Control)(ByVal form As Form, ByVal name As String) As T
-        Return CType(form.Controls.Find(name, True)(0), T)
-    End Function
 End Module
 
 ' Answers the program's modal boxes from inside the test: a timer on the test's thread ticks in the

@@ -9,10 +9,10 @@ Public Class UninstallerTests
         form.Dispose()
     End Sub
 
-    Private Function Click(ByVal button As String, ByVal ParamArray answeredNo As String()) As List(Of String)
+    Private Function Click(ByVal button As Button, ByVal ParamArray answeredNo As String()) As List(Of String)
         form.Show()
         Using boxes As New MessageBoxes(answeredNo)
-            Find(Of Button)(form, button).PerformClick()
+            button.PerformClick()
             Return boxes.Shown
         End Using
     End Function
@@ -20,7 +20,7 @@ Public Class UninstallerTests
     <Fact>
     Public Sub StartShowsTheWindowWithItsPicture()
         form.Show()
-        Assert.NotNull(Find(Of PictureBox)(form, "PictureBox1").Image)
+        Assert.NotNull(form.PictureBox1.Image)
         Assert.Equal("LiveDDM Uninstaller", form.Text)
     End Sub
 
@@ -45,7 +45,7 @@ Public Class UninstallerTests
         Registry.CurrentUser.CreateSubKey("software\VB and VBA Program Settings\liveDDM\Settings").Close()
         Registry.LocalMachine.CreateSubKey("software\microsoft\windows\currentversion\uninstall\LiveDDM").Close()
 
-        Dim shown As List(Of String) = Click("btUninstall")
+        Dim shown As List(Of String) = Click(form.btUninstall)
 
         Assert.Equal({"Are you sure to remove all LiveDDM files and Registries", "Uninstall all LiveDDM files and registry keys!"}, shown)
         Assert.False(File.Exists(system32 & "liveddm.ocx"))
@@ -58,12 +58,12 @@ Public Class UninstallerTests
         Assert.Null(Registry.CurrentUser.OpenSubKey("software\VB and VBA Program Settings\liveDDM"))
         Assert.Null(Registry.LocalMachine.OpenSubKey("software\microsoft\windows\currentversion\uninstall\LiveDDM"))
         Assert.Equal({"Delete the File:liveddm.ocx", "Delete directory:" & GetFolderPath("INSIDELIVE"), "Delete the start Menu shortcuts", "Delete the Shortcut on the desktop"},
-                     Find(Of ListBox)(form, "lbMessage").Items.Cast(Of String)())
+                     form.lbMessage.Items.Cast(Of String)())
     End Sub
 
     <Fact>
     Public Sub UninstallWithoutTheListSaysSoAndExits()
-        Dim shown As List(Of String) = Click("btUninstall")
+        Dim shown As List(Of String) = Click(form.btUninstall)
         Assert.Equal("Can not continue to uninstall because there is no Uninstall XML file", shown.Last())
         Assert.True(form.IsDisposed)
     End Sub
@@ -71,20 +71,20 @@ Public Class UninstallerTests
     <Fact>
     Public Sub UninstallAnsweredNoChangesNothing()
         Registry.LocalMachine.CreateSubKey("software\microsoft\windows\currentversion\uninstall\LiveDDM").Close()
-        Assert.Equal({"Are you sure to remove all LiveDDM files and Registries"}, Click("btUninstall", "Are you sure"))
+        Assert.Equal({"Are you sure to remove all LiveDDM files and Registries"}, Click(form.btUninstall, "Are you sure"))
         Assert.NotNull(Registry.LocalMachine.OpenSubKey("software\microsoft\windows\currentversion\uninstall\LiveDDM"))
         Assert.False(form.IsDisposed)
     End Sub
 
     <Fact>
     Public Sub CancelAsksThenExits()
-        Assert.Equal({"Do you want to exit the uninstallation?"}, Click("btCancel"))
+        Assert.Equal({"Do you want to exit the uninstallation?"}, Click(form.btCancel))
         Assert.True(form.IsDisposed)
     End Sub
 
     <Fact>
     Public Sub CancelAnsweredNoStays()
-        Click("btCancel", "exit")
+        Click(form.btCancel, "exit")
         Assert.False(form.IsDisposed)
     End Sub
 End Class
