@@ -3,9 +3,10 @@
 #   test: builds everything and runs the tests; installer, uninstaller: builds and starts it.
 # As root, in private network and host name namespaces (loopback the only address, the machine
 # name upper case as on Windows), with vsftpd on 127.0.0.1:21 standing for the vendor's FTP
-# server, under Mono with MONO_IOMAP=all, on DISPLAY (Xvfb when it is unset). The programs see run/drive as the system drive (SystemDrive) and
-# run/hklm as HKEY_LOCAL_MACHINE; the installer gets the SQL Server stand-in (instance LIVEDDM,
-# catalogue in run/sql). The tests use folders of their own and start their own stand-in.
+# server, under Mono with MONO_IOMAP=all, on DISPLAY (Xvfb when it is unset). The programs see
+# run/drive as the system drive (SystemDrive) and run/hklm as HKEY_LOCAL_MACHINE; the installer
+# gets the SQL Server stand-in (instance LIVEDDM, catalogue in run/sql). The tests use folders of
+# their own and start their own stand-in.
 set -eu
 cd "$(dirname "$0")"
 top=$PWD
