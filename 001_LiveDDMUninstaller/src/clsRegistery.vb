@@ -50,6 +50,7 @@ Public Class clsRegistery
             Else
                 Dim sRtnValue As String
                 sRtnValue = regAccessor.GetValue(_sRegisterKey)
+                regAccessor.Close()
                 Return sRtnValue
             End If
         Catch ex As Exception
@@ -58,15 +59,17 @@ Public Class clsRegistery
     End Function
 
     Public Sub CreateSubRegisterKey()
+        Dim regAccessor As RegistryKey
         Try
-            Dim regAccessor As RegistryKey
             regAccessor = Registry.CurrentUser.OpenSubKey(_sRegisterPath, True)
             ' The parent path must already exist. If OpenSubKey returns Nothing, this call fails
             ' and surfaces as ArgumentException.
             Dim regNewSubKey As RegistryKey = regAccessor.CreateSubKey(_sRegisterKey)
-            regAccessor.Close()
+            regNewSubKey.Close()
         Catch ex As Exception
             Throw New ArgumentException(ex.Message)
+        Finally
+            If regAccessor IsNot Nothing Then regAccessor.Close()
         End Try
     End Sub
     Public Function WriteRegisterKeyValue() As Boolean
@@ -86,6 +89,7 @@ Public Class clsRegistery
                 regAccessor = Registry.CurrentUser.CreateSubKey(_sRegisterPath.Trim)
             End If
             regAccessor.SetValue(_sRegisterKey, _sRegisterKeyvalue)
+            regAccessor.Close()
             Return True
         Catch ex As Exception
             Throw New ArgumentException(ex.Message)

@@ -67,9 +67,15 @@ Partial Public Class frmUninstaller
                 If System.IO.Directory.Exists(sdr + "program files\liveddm") Then
                     System.IO.Directory.Delete(sdr + "program files\liveddm", True)
                 End If
+                ' A step above that failed left its error in Err.
+                Dim sFailed As String = Err.Description
                 ' The Add/Remove Programs entry is removed last, after every file and folder step.
                 Call DeleteAddRemoveLiveDDM()
-                MsgBox("Uninstall all LiveDDM files and registry keys!")
+                If sFailed = "" Then
+                    MsgBox("Uninstall all LiveDDM files and registry keys!")
+                Else
+                    MsgBox(sFailed)
+                End If
             End If
         End If
 
@@ -148,9 +154,10 @@ Partial Public Class frmUninstaller
                                 If _registerFlag = True And _SystemFolderFlag = False Then
                                     If System.IO.File.Exists(Environment.SystemDirectory.Trim & "\regsvr32.exe") Then
                                         lbMessage.Items.Add("Remove the registry:" & _fileName)
-                                        ' Shell returns without waiting for regsvr32. -u
+                                        ' Shell waits for regsvr32 to end, so the file is
+                                        ' deleted only after it is unregistered. -u
                                         ' unregisters and -s suppresses its dialogs.
-                                        Shell(Environment.SystemDirectory.Trim & "\regsvr32.exe """ & GetFolderPath(_directory) & _fileName & """ -s -u", AppWinStyle.Hide)
+                                        Shell(Environment.SystemDirectory.Trim & "\regsvr32.exe """ & GetFolderPath(_directory) & _fileName & """ -s -u", AppWinStyle.Hide, True)
                                     End If
 
                                 End If
@@ -170,7 +177,7 @@ Partial Public Class frmUninstaller
                                     If _registerFlag = True And _SystemFolderFlag = False Then
                                         If System.IO.File.Exists(Environment.SystemDirectory.Trim & "\regsvr32.exe") Then
                                             lbMessage.Items.Add("Remove the registry:" & _fileName)
-                                            Shell(Environment.SystemDirectory.Trim & "\regsvr32.exe """ & GetFolderPath(_directory) & _fileName & """ -s -u", AppWinStyle.Hide)
+                                            Shell(Environment.SystemDirectory.Trim & "\regsvr32.exe """ & GetFolderPath(_directory) & _fileName & """ -s -u", AppWinStyle.Hide, True)
                                         End If
                                         'delete file
                                         If _SystemFolderFlag = False Then
@@ -190,18 +197,17 @@ Partial Public Class frmUninstaller
             'delete all other registry subkey
             registerKey.RegisterPath = "software\VB and VBA program Settings\liveddm"
             ' This is the key where VB's SaveSetting stores values, and it is deleted once after
-            ' all entries. If it is absent, the exception goes to the Catch and the Close below is
-            ' not reached.
+            ' all entries. If it is absent, the exception goes to the Catch.
             registerKey.DeleteRegisterKeyTree()
 
-
-            myXmlTextReader.Close()
-            myXmlTextReader = Nothing
 
         Catch ex As Exception
 
             MsgBox(ex.Message)
 
+        Finally
+            ' The list is closed also when an entry or the key deletion failed.
+            If myXmlTextReader IsNot Nothing Then myXmlTextReader.Close()
         End Try
 
     End Sub
