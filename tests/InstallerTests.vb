@@ -109,22 +109,22 @@ Public Class InstallerTests
     Public Sub ManifestEntriesFollowTheirUpdateIdAndFlags()
         Dim source As String = drive & "/source"
         Dim system32 As String = clsCommon.GetFolderPath("SYSTEM32")
+        ' File versions 4.6.31308.1 and 4.6.28619.1: they differ past the second dot only.
         Dim newer As String = AppDomain.CurrentDomain.BaseDirectory & "System.Memory.dll"
-        Dim older As String = AppDomain.CurrentDomain.BaseDirectory & "xunit.core.dll"
+        Dim older As String = AppDomain.CurrentDomain.BaseDirectory & "System.Buffers.dll"
         Directory.CreateDirectory(source)
         For Each name As String In {"replaced.dll", "pinned.dll", "shared.dll"}
             File.Copy(newer, source & "/" & name)
+            File.Copy(older, system32 & name)
         Next
-        File.WriteAllText(source & "/same.txt", "new")
-        File.Copy(older, system32 & "replaced.dll")
-        File.Copy(older, system32 & "pinned.dll")
-        File.WriteAllText(system32 & "same.txt", "old")
+        File.WriteAllText(source & "/unversioned.txt", "new")
+        File.WriteAllText(system32 & "unversioned.txt", "old")
         Registry.CurrentUser.CreateSubKey("software\VB and VBA Program Settings\liveDDM\Settings").SetValue("servername", "mine")
         File.WriteAllText(source & "/m.xml", "<m>" &
             "<f UpdateID=""0"" FileName="""" Directory=""LIVEDDM"" c4=""False"" c5=""False""/>" &
             "<f UpdateID=""1"" FileName=""replaced.dll"" Directory=""SYSTEM32"" c4=""True"" c5=""False""/>" &
             "<f UpdateID=""1"" FileName=""pinned.dll"" Directory=""SYSTEM32"" c4=""False"" c5=""True""/>" &
-            "<f UpdateID=""1"" FileName=""same.txt"" Directory=""SYSTEM32"" c4=""False"" c5=""False""/>" &
+            "<f UpdateID=""1"" FileName=""unversioned.txt"" Directory=""SYSTEM32"" c4=""False"" c5=""False""/>" &
             "<f UpdateID=""2"" FileName=""servername"" Directory=""(local)"" c4=""False"" c5=""False""/>" &
             "<f UpdateID=""2"" FileName=""dbname"" Directory=""LiveDDM"" c4=""False"" c5=""False""/>" &
             "<f UpdateID=""3"" FileName=""shared.dll"" Directory=""SYSTEM32"" c4=""False"" c5=""False""/></m>")
@@ -135,13 +135,23 @@ Public Class InstallerTests
         Assert.True(Directory.Exists(clsCommon.GetFolderPath("LIVEDDM")))
         Assert.Equal(File.ReadAllBytes(newer), File.ReadAllBytes(system32 & "replaced.dll"))
         Assert.Equal(File.ReadAllBytes(older), File.ReadAllBytes(system32 & "pinned.dll"))
-        Assert.Equal("old", File.ReadAllText(system32 & "same.txt"))
+        Assert.Equal("new", File.ReadAllText(system32 & "unversioned.txt"))
         Dim settings As RegistryKey = Registry.CurrentUser.OpenSubKey("software\VB and VBA Program Settings\liveDDM\Settings")
         Assert.Equal({"mine", "LiveDDM"}, {settings.GetValue("servername"), settings.GetValue("dbname")})
-        Assert.False(File.Exists(system32 & "shared.dll"))
+        Assert.Equal(File.ReadAllBytes(older), File.ReadAllBytes(system32 & "shared.dll"))
 
         form.InstallFiles(source, "m.xml", "1")
-        Assert.True(File.Exists(system32 & "shared.dll"))
+        Assert.Equal(File.ReadAllBytes(newer), File.ReadAllBytes(system32 & "shared.dll"))
+    End Sub
+
+    <Fact>
+    Public Sub WorkstationInstallThatFailsToCopyAFileIsNotReportedAsDone()
+        Directory.CreateDirectory(drive & "\PROGRAM FILES")
+        File.WriteAllText(drive & "\PROGRAM FILES\LIVEDDM", "a file where the program folder goes")
+        form.btnNext.PerformClick()
+        Assert.DoesNotContain("LiveDDM Successfully installed!do you wish to run the Starter?", boxes.Shown)
+        Assert.Contains("LIVEDDM", boxes.Shown.Single())
+        Assert.False(form.IsDisposed)
     End Sub
 
     <Fact>

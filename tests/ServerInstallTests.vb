@@ -93,13 +93,18 @@ Public Class ServerInstallTests
     End Sub
 
     <Fact>
-    Public Sub DroppingAMissingDatabaseOrRestoringAMissingBackupIsReported()
+    Public Sub DroppingOrOpeningAMissingDatabaseOrRestoringAMissingBackupIsReported()
         Assert.False(verify.RewriteDatabase("Missing"))
         Assert.StartsWith("Cannot drop the database 'Missing'", boxes.Shown.Last())
         clsCommon.sLiveDDMBZ = False
         verify.RestoreLiveDDM(drive & "/none.DDMBak", target, "LiveDDM")
         Assert.True(clsCommon.sLiveDDMBZ)
         Assert.StartsWith("Cannot open backup device", boxes.Shown.Last())
+        clsCommon.sLiveDDMBZ = False
+        clsCommon.connStr2 = clsCommon.connStr2.Replace("database=LiveDDM", "database=Missing")
+        verify.ExecuteSQLScript()
+        Assert.True(clsCommon.sLiveDDMBZ)
+        Assert.StartsWith("Cannot open database ""Missing""", boxes.Shown.Last())
     End Sub
 
     <Fact>

@@ -95,6 +95,7 @@ Public Class clsDBAccess
     Public Function returnNoValuefromSQLCommand() As Boolean
         Dim sqlConn As SqlConnection
         Dim sqlCmd As SqlCommand
+        Dim iTries As Integer = 0
         Try
 1:          Try
                 sqlConn = New SqlConnection(_conn)
@@ -105,15 +106,22 @@ Public Class clsDBAccess
                 returnNoValuefromSQLCommand = True
             Catch ex As System.Data.SqlClient.SqlException
                 sLiveDDMBZ = True
-                ' Error 4060 jumps back to label 1 and reruns from a new connection, with no retry
-                ' limit. Error 3634 shows its own text. Error 11 shows nothing. Every error sets
-                ' sLiveDDMBZ and returns False.
+                ' Error 4060 waits a second and jumps back to label 1 to rerun from a new
+                ' connection, five attempts in all; the last one shows its text. Error 3634 shows
+                ' its own text. Error 11 shows nothing. Every error sets sLiveDDMBZ and returns
+                ' False.
                 Select Case ex.Number
                     Case 3634
                         MsgBox("The Database has been in useed by another instance in the folder!")
                         Exit Try
                     Case 4060
-                        GoTo 1
+                        iTries += 1
+                        If iTries < 5 Then
+                            System.Threading.Thread.Sleep(1000)
+                            GoTo 1
+                        End If
+                        MsgBox(ex.Message)
+                        Exit Try
                     Case 11
                         Exit Try
                     Case Else

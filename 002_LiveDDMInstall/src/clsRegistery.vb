@@ -44,6 +44,7 @@ Public Class clsRegistery
                 vKeyValue = "None"
             Else
                 vKeyValue = CStr(objOpenkey.GetValue(_sRegisterKey))
+                objOpenkey.Close()
             End If
             Return vKeyValue
         Catch ex As Exception
@@ -56,7 +57,7 @@ Public Class clsRegistery
             ' The parent path must already exist. If it does not, objOpenkey is Nothing and the
             ' call fails as ArgumentException.
             objOpenkey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(_sRegisterPath, True)
-            objOpenkey.CreateSubKey(_sRegisterKey)
+            objOpenkey.CreateSubKey(_sRegisterKey).Close()
             objOpenkey.Close()
         Catch ex As Exception
             Throw New ArgumentException(ex.Message)
@@ -77,10 +78,11 @@ Public Class clsRegistery
                 objOpenkey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey(_sRegisterPath.Trim())
             End If
             objOpenkey.SetValue(_sRegisterKey, _sRegisterKeyvalue)
-            objOpenkey.Close()
             Return True
         Catch ex As Exception
             Throw New ArgumentException(ex.Message)
+        Finally
+            If objOpenkey IsNot Nothing Then objOpenkey.Close()
         End Try
     End Function
     ''' <summary>

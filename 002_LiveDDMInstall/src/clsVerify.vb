@@ -129,6 +129,7 @@ Public Class clsVerify
             ' instead of returning False.
             Dim baseKey As RegistryKey = Registry.LocalMachine.OpenSubKey(sVer, True)
             If Not baseKey Is Nothing Then
+                baseKey.Close()
             Else
                 Return False
             End If
@@ -141,6 +142,7 @@ Public Class clsVerify
         Try
             Dim baseKey As RegistryKey = Registry.LocalMachine.OpenSubKey(clsCommon.GetRegisterValue("[FW2.0]"), True)
             If Not baseKey Is Nothing Then
+                baseKey.Close()
             Else
                 Return False
             End If
@@ -272,6 +274,7 @@ Public Class clsVerify
             Dim sVal As String = clsCommon.GetRegisterValue(strOS)
             If Not baseKey Is Nothing Then
                 sVal = CStr(baseKey.GetValue("csdversion", ""))
+                baseKey.Close()
                 If sVal.Trim = "" Then Return False
             Else
                 Return False
@@ -282,7 +285,8 @@ Public Class clsVerify
         End Try
     End Function
     Public Sub close()
-        Me.close()
+        ' clsVerify holds no open connection, file or key between calls, so there is nothing to
+        ' release.
     End Sub
     Public Sub CreateShortCutFunc(ByVal shortcutName As String, ByVal sTargetPath As String, ByVal sDesc As String, ByVal sSaveDir As String)
         Try
@@ -328,6 +332,7 @@ Public Class clsVerify
         Try
             ' Any response counts as reachable. An error status throws, and the result is False.
             connetionResponce = connetionRequest.GetResponse()
+            connetionResponce.Close()
             connetionRequest = Nothing
             Return True
         Catch exp As Exception

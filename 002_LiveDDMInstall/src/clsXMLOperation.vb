@@ -41,8 +41,8 @@ Public Class clsXMLOperation
     End Property
 
     Public Sub RegisterApplicationKey()
+        Dim _UpdateXMLTag As XmlTextReader
         Try
-            Dim _UpdateXMLTag As XmlTextReader
             ' The list is read from the folder given in GetXMLFilePath, and files listed in it are
             ' copied from that same folder.
             _UpdateXMLTag = New XmlTextReader(_XMLFilePath.Trim + "\" + _XMLFileName.Trim)
@@ -117,10 +117,10 @@ Public Class clsXMLOperation
                             If _UpdateType = True And _DeleteUpdate = False Then
                                 If System.IO.File.Exists(System.Environment.SystemDirectory.Trim + "\regsvr32.exe") Then
                                     ' The file is unregistered and then registered again, with no
-                                    ' dialogs. Wait is False, so this method does not wait for
-                                    ' either regsvr32 run to end.
+                                    ' dialogs. The unregister run is waited for, so the register
+                                    ' run comes after it; the register run is not waited for.
                                     Shell(System.Environment.SystemDirectory.Trim + "\regsvr32.exe """ + clsCommon.GetFolderPath(_FilePath) + _FileName + """ -s -u", _
-                                                AppWinStyle.Hide, False)
+                                                AppWinStyle.Hide, True)
                                     Shell(System.Environment.SystemDirectory.Trim + "\regsvr32.exe """ + clsCommon.GetFolderPath(_FilePath) + _FileName + """ -s ", _
                                                     AppWinStyle.Hide, False)
                                 End If
@@ -147,7 +147,7 @@ Public Class clsXMLOperation
                                 If _UpdateType = True And _DeleteUpdate = False Then
                                     If System.IO.File.Exists(System.Environment.SystemDirectory.Trim + "\regsvr32.exe") Then
                                         Shell(System.Environment.SystemDirectory.Trim + "\regsvr32.exe """ + clsCommon.GetFolderPath(_FilePath) + _FileName + """ -s -u", _
-                                                AppWinStyle.Hide, False)
+                                                AppWinStyle.Hide, True)
                                         Shell(System.Environment.SystemDirectory.Trim + "\regsvr32.exe """ + clsCommon.GetFolderPath(_FilePath) + _FileName + """ -s ", _
                                                         AppWinStyle.Hide, False)
                                     End If
@@ -160,6 +160,8 @@ Public Class clsXMLOperation
         Catch ex As Exception
             ' Any failure is raised again as an ArgumentException that carries only the message.
             Throw New ArgumentException(ex.Message.ToString)
+        Finally
+            If _UpdateXMLTag IsNot Nothing Then _UpdateXMLTag.Close()
         End Try
     End Sub
 End Class

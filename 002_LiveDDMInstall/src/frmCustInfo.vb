@@ -292,6 +292,12 @@ Public Class frmCustInfo
             ' Runs for both modes; a workstation skips everything above and only gets files,
             ' shortcuts and the uninstall entry.
             InstallWorkstattion()
+            ' A failed copy, registration or shortcut was shown and set the flag, so the install
+            ' is not reported as done.
+            If clsCommon.sLiveDDMBZ = True Then
+                lblWarning.Text = ""
+                Exit Sub
+            End If
 
             ' For "C:\Windows\system32", LOc is 3 and varSysDirDrive becomes "C:\", the root that
             ' "program files\..." is appended to.
@@ -366,8 +372,9 @@ Public Class frmCustInfo
             End If
 
             CmdStartInfo.FileName = clsCommon.varStartPath + "\commonfiles\sqlserver2005\sqlexpr.exe"
-            ' DISABLENETWORKPROTOCOLS is 0, and each directory argument ends in a backslash.
-            CmdStartInfo.Arguments = "/qb SQLACCOUNT=" & Chr(34) & "NT AUTHORITY\SYSTEM" & Chr(34) & " ADDLOCAL=ALL DISABLENETWORKPROTOCOLS=" & sOptions & " SECURITYMODE=SQL " & "INSTANCENAME=" & strInstancename & " SAPWD=" & strStrongPass & " " & "INSTALLSQLDIR=" & Trim(strTargetDir) & "\ " & "INSTALLSQLDATADIR=" & Trim(strTargetDir) & "\"
+            ' DISABLENETWORKPROTOCOLS is 0, and each directory argument ends in a backslash. The
+            ' password and the directories are quoted, since they may hold spaces.
+            CmdStartInfo.Arguments = "/qb SQLACCOUNT=" & Chr(34) & "NT AUTHORITY\SYSTEM" & Chr(34) & " ADDLOCAL=ALL DISABLENETWORKPROTOCOLS=" & sOptions & " SECURITYMODE=SQL " & "INSTANCENAME=" & strInstancename & " SAPWD=" & Chr(34) & strStrongPass & Chr(34) & " " & "INSTALLSQLDIR=" & Chr(34) & Trim(strTargetDir) & "\" & Chr(34) & " " & "INSTALLSQLDATADIR=" & Chr(34) & Trim(strTargetDir) & "\" & Chr(34)
 
             CmdProcess.StartInfo = CmdStartInfo
             CmdProcess.Start()
@@ -379,7 +386,7 @@ Public Class frmCustInfo
                 MsgBox("The SQL server 2005 has been installed!", , "LiveDDM Installer")
                 clsCommon.sInstallSQL = True
                 cobSQLServer.Text = Environment.MachineName.Trim & "\" & UCase(cobSQLServer.Text.Trim)
-                cobSQLServer.Items.Add(Environment.MachineName.Trim & "\" & UCase(cobSQLServer.Text.Trim))
+                cobSQLServer.Items.Add(cobSQLServer.Text)
             Else
                 MsgBox("The SQL server 2005 has not been installed!")
                 clsCommon.sInstallSQL = False
@@ -587,7 +594,7 @@ Public Class frmCustInfo
             If RegKey Is Nothing Then
                 RegKey = Registry.LocalMachine.OpenSubKey("software\microsoft\windows\currentversion\uninstall", True)
                 ' Create the sub key below the uninstall key. 
-                RegKey.CreateSubKey("LiveDDM")
+                RegKey.CreateSubKey("LiveDDM").Close()
             End If
 
             ' Close the sub key. 
@@ -632,9 +639,10 @@ Public Class frmCustInfo
         Dim bolAttrC5 As Boolean
         Dim strAttrUpdateID$
         Dim i%
+        Dim aReader As XmlTextReader
 
         Try
-            Dim aReader As New XmlTextReader(_xmlFilePath.Trim & "\" & _xmlFileName.Trim)
+            aReader = New XmlTextReader(_xmlFilePath.Trim & "\" & _xmlFileName.Trim)
             ' With no resolver, the reader fetches no external DTD or entity while parsing the
             ' manifest.
             aReader.XmlResolver = Nothing
@@ -687,7 +695,9 @@ Public Class frmCustInfo
                                 Dim fvi As FileVersionInfo = FileVersionInfo.GetVersionInfo(_xmlFilePath & "\" & strAttrFilename)
                                 Dim fvi1 As FileVersionInfo = FileVersionInfo.GetVersionInfo(clsCommon.GetFolderPath(strAttrDirectory) & strAttrFilename)
                                 'Lets make sure the current file being updated is less than this one ...
-                                If Val(fvi1.FileVersion) < Val(fvi.FileVersion) Then
+                                ' All four parts are compared, and a packaged file with no version
+                                ' is always copied.
+                                If fvi.FileVersion = "" OrElse New Version(fvi1.FileMajorPart, fvi1.FileMinorPart, fvi1.FileBuildPart, fvi1.FilePrivatePart) < New Version(fvi.FileMajorPart, fvi.FileMinorPart, fvi.FileBuildPart, fvi.FilePrivatePart) Then
                                     ' With c5 True, both the copy and the registration are
                                     ' skipped; c4 only matters when c5 is False.
                                     If bolAttrC5 = False Then
@@ -701,10 +711,10 @@ Public Class frmCustInfo
                                     'UnRegister and Register (if C4 is true) 
                                     If bolAttrC4 = True And bolAttrC5 = False Then
                                         If File.Exists(Environment.SystemDirectory.Trim & "\regsvr32.exe") = True Then
-                                            ' Shell starts regsvr32 silently (-s) and returns
-                                            ' without waiting, so the unregister and register runs
-                                            ' are started back to back.
-                                            Shell((Environment.SystemDirectory.Trim & "\regsvr32.exe") & " " & Chr(34) & clsCommon.GetFolderPath(strAttrDirectory) & strAttrFilename & Chr(34) & " -s -u", AppWinStyle.Hide)
+                                            ' Shell runs regsvr32 silently (-s) and waits for the
+                                            ' unregister run, so the register run starts after
+                                            ' it ends.
+                                            Shell((Environment.SystemDirectory.Trim & "\regsvr32.exe") & " " & Chr(34) & clsCommon.GetFolderPath(strAttrDirectory) & strAttrFilename & Chr(34) & " -s -u", AppWinStyle.Hide, True)
                                             Shell((Environment.SystemDirectory.Trim & "\regsvr32.exe") & " " & Chr(34) & clsCommon.GetFolderPath(strAttrDirectory) & strAttrFilename & Chr(34) & " -s ", AppWinStyle.Hide)
                                         End If
                                     End If
@@ -716,7 +726,7 @@ Public Class frmCustInfo
                                 'UnRegister and Register (if C4 is true) 
                                 If bolAttrC4 = True And bolAttrC5 = False Then
                                     If File.Exists(Environment.SystemDirectory.Trim & "\regsvr32.exe") = True Then
-                                        Shell((Environment.SystemDirectory.Trim & "\regsvr32.exe") & " " & Chr(34) & clsCommon.GetFolderPath(strAttrDirectory) & strAttrFilename & Chr(34) & " -s -u", AppWinStyle.Hide)
+                                        Shell((Environment.SystemDirectory.Trim & "\regsvr32.exe") & " " & Chr(34) & clsCommon.GetFolderPath(strAttrDirectory) & strAttrFilename & Chr(34) & " -s -u", AppWinStyle.Hide, True)
                                         Shell((Environment.SystemDirectory.Trim & "\regsvr32.exe") & " " & Chr(34) & clsCommon.GetFolderPath(strAttrDirectory) & strAttrFilename & Chr(34) & " -s ", AppWinStyle.Hide)
                                     End If
                                 End If
@@ -742,7 +752,9 @@ Public Class frmCustInfo
                                     Dim fvi As FileVersionInfo = FileVersionInfo.GetVersionInfo(_xmlFilePath & "\" & strAttrFilename)
                                     Dim fvi1 As FileVersionInfo = FileVersionInfo.GetVersionInfo(clsCommon.GetFolderPath(strAttrDirectory) & strAttrFilename)
                                     'Lets make sure the current file being updated is less than this one ...
-                                    If Val(fvi1.FileVersion) < Val(fvi.FileVersion) Then
+                                    ' All four parts are compared, and a packaged file with no
+                                    ' version is always copied.
+                                    If fvi.FileVersion = "" OrElse New Version(fvi1.FileMajorPart, fvi1.FileMinorPart, fvi1.FileBuildPart, fvi1.FilePrivatePart) < New Version(fvi.FileMajorPart, fvi.FileMinorPart, fvi.FileBuildPart, fvi.FilePrivatePart) Then
                                         If bolAttrC5 = False Then
                                             File.Delete(clsCommon.GetFolderPath(strAttrDirectory) & strAttrFilename)
                                             File.Copy(_xmlFilePath & "\" & strAttrFilename, clsCommon.GetFolderPath(strAttrDirectory) & strAttrFilename)
@@ -751,7 +763,7 @@ Public Class frmCustInfo
                                         'UnRegister and Register (if C4 is true) 
                                         If bolAttrC4 = True And bolAttrC5 = False Then
                                             If File.Exists(Environment.SystemDirectory.Trim & "\regsvr32.exe") = True Then
-                                                Shell((Environment.SystemDirectory.Trim & "\regsvr32.exe") & " " & Chr(34) & clsCommon.GetFolderPath(strAttrDirectory) & strAttrFilename & Chr(34) & " -s -u", AppWinStyle.Hide)
+                                                Shell((Environment.SystemDirectory.Trim & "\regsvr32.exe") & " " & Chr(34) & clsCommon.GetFolderPath(strAttrDirectory) & strAttrFilename & Chr(34) & " -s -u", AppWinStyle.Hide, True)
                                                 Shell((Environment.SystemDirectory.Trim & "\regsvr32.exe") & " " & Chr(34) & clsCommon.GetFolderPath(strAttrDirectory) & strAttrFilename & Chr(34) & " -s ", AppWinStyle.Hide)
                                             End If
                                         End If
@@ -763,7 +775,7 @@ Public Class frmCustInfo
                                     'UnRegister and Register (if C4 is true) 
                                     If bolAttrC4 = True And bolAttrC5 = False Then
                                         If File.Exists(Environment.SystemDirectory.Trim & "\regsvr32.exe") = True Then
-                                            Shell((Environment.SystemDirectory.Trim & "\regsvr32.exe") & " " & Chr(34) & clsCommon.GetFolderPath(strAttrDirectory) & strAttrFilename & Chr(34) & " -s -u", AppWinStyle.Hide)
+                                            Shell((Environment.SystemDirectory.Trim & "\regsvr32.exe") & " " & Chr(34) & clsCommon.GetFolderPath(strAttrDirectory) & strAttrFilename & Chr(34) & " -s -u", AppWinStyle.Hide, True)
                                             Shell((Environment.SystemDirectory.Trim & "\regsvr32.exe") & " " & Chr(34) & clsCommon.GetFolderPath(strAttrDirectory) & strAttrFilename & Chr(34) & " -s ", AppWinStyle.Hide)
                                         End If
                                     End If
@@ -781,6 +793,8 @@ Public Class frmCustInfo
             lblWarning.Text = ""
             clsCommon.sLiveDDMBZ = True
             MsgBox(ex.Message)
+        Finally
+            If aReader IsNot Nothing Then aReader.Close()
         End Try
     End Sub
 
@@ -795,9 +809,10 @@ Public Class frmCustInfo
         Dim bolAttrC5 As Boolean
         Dim strAttrUpdateID$
         Dim i%
+        Dim aReader As XmlTextReader
 
         Try
-            Dim aReader As New XmlTextReader(clsCommon.varStartPath & "\commonfiles\liveddmupdateinfo11.xml")
+            aReader = New XmlTextReader(clsCommon.varStartPath & "\commonfiles\liveddmupdateinfo11.xml")
             aReader.XmlResolver = Nothing
             Dim SS As New clsRegistery
 
@@ -832,7 +847,7 @@ Public Class frmCustInfo
                                 Dim fvi As FileVersionInfo = FileVersionInfo.GetVersionInfo(clsCommon.varStartPath & "\commonfiles\" & strAttrFilename)
                                 Dim fvi1 As FileVersionInfo = FileVersionInfo.GetVersionInfo(clsCommon.GetFolderPath(strAttrDirectory) & strAttrFilename)
                                 'Lets make sure the current file being updated is less than this one ...
-                                If Val(fvi1.FileVersion) <= Val(fvi.FileVersion) Then
+                                If New Version(fvi1.FileMajorPart, fvi1.FileMinorPart, fvi1.FileBuildPart, fvi1.FilePrivatePart) <= New Version(fvi.FileMajorPart, fvi.FileMinorPart, fvi.FileBuildPart, fvi.FilePrivatePart) Then
                                     If bolAttrC5 = False Then
                                         File.Delete(clsCommon.GetFolderPath(strAttrDirectory) & strAttrFilename)
                                         File.Copy(clsCommon.varStartPath & "\commonfiles\" & strAttrFilename, clsCommon.GetFolderPath(strAttrDirectory) & strAttrFilename)
@@ -841,7 +856,7 @@ Public Class frmCustInfo
                                     'UnRegister and Register (if C4 is true) 
                                     If bolAttrC4 = True And bolAttrC5 = False Then
                                         If File.Exists(Environment.SystemDirectory.Trim & "\regsvr32.exe") = True Then
-                                            Shell((Environment.SystemDirectory.Trim & "\regsvr32.exe") & " " & Chr(34) & clsCommon.GetFolderPath(strAttrDirectory) & strAttrFilename & Chr(34) & " -s -u", AppWinStyle.Hide)
+                                            Shell((Environment.SystemDirectory.Trim & "\regsvr32.exe") & " " & Chr(34) & clsCommon.GetFolderPath(strAttrDirectory) & strAttrFilename & Chr(34) & " -s -u", AppWinStyle.Hide, True)
                                             Shell((Environment.SystemDirectory.Trim & "\regsvr32.exe") & " " & Chr(34) & clsCommon.GetFolderPath(strAttrDirectory) & strAttrFilename & Chr(34) & " -s ", AppWinStyle.Hide)
                                         End If
                                     End If
@@ -853,7 +868,7 @@ Public Class frmCustInfo
                                 'UnRegister and Register (if C4 is true) 
                                 If bolAttrC4 = True And bolAttrC5 = False Then
                                     If File.Exists(Environment.SystemDirectory.Trim & "\regsvr32.exe") = True Then
-                                        Shell((Environment.SystemDirectory.Trim & "\regsvr32.exe") & " " & Chr(34) & clsCommon.GetFolderPath(strAttrDirectory) & strAttrFilename & Chr(34) & " -s -u", AppWinStyle.Hide)
+                                        Shell((Environment.SystemDirectory.Trim & "\regsvr32.exe") & " " & Chr(34) & clsCommon.GetFolderPath(strAttrDirectory) & strAttrFilename & Chr(34) & " -s -u", AppWinStyle.Hide, True)
                                         Shell((Environment.SystemDirectory.Trim & "\regsvr32.exe") & " " & Chr(34) & clsCommon.GetFolderPath(strAttrDirectory) & strAttrFilename & Chr(34) & " -s ", AppWinStyle.Hide)
                                     End If
                                 End If
@@ -868,6 +883,8 @@ Public Class frmCustInfo
             lblWarning.Text = ""
             clsCommon.sLiveDDMBZ = True
             MsgBox(ex.Message)
+        Finally
+            If aReader IsNot Nothing Then aReader.Close()
         End Try
     End Sub
 
