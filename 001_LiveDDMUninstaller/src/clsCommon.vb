@@ -20,13 +20,13 @@ Module clsCommon
             ' uninstaller must run from the folder that holds commonfiles.
             reader = New System.IO.StreamReader(System.Windows.Forms.Application.StartupPath.Trim & "\commonfiles\" & "install.ini")
             While reader.Peek <> -1
-                Dim str1 As String = Trim(reader.ReadLine)
+                Dim strLine As String = Trim(reader.ReadLine)
                 ' Only the first seven characters of each trimmed line are compared, so a key of
                 ' any other length does not match a longer line. The value is the rest of the
                 ' line, trimmed. For the key "SERVER=", the line "SERVER= PC01" gives "PC01". If
                 ' no line matches, the function returns Nothing.
-                If Mid(str1, 1, 7) = Trim(strKey) Then
-                    GetRegisterValue = Trim(Mid(str1, 8))
+                If Mid(strLine, 1, 7) = Trim(strKey) Then
+                    GetRegisterValue = Trim(Mid(strLine, 8))
                     ' Returning here still runs the Finally block, so the reader is closed.
                     Return GetRegisterValue
                 End If
@@ -52,9 +52,9 @@ Module clsCommon
         ' that holds the system directory, and an unknown key gives "". The Documents and Settings
         ' and Program Files paths are fixed text rather than shell folder lookups, so they only
         ' match that layout on that drive.
-        Dim intloc1 As Integer
-        Dim intloc2 As Integer
-        Dim sDriver As Object = "c:\"
+        Dim intPos As Integer
+        Dim intNext As Integer
+        Dim sSystemDrive As Object = "c:\"
         Dim strSystemFolder As String
         Dim strDirectory As String = ""
 
@@ -64,17 +64,17 @@ Module clsCommon
         '-------get the driver of the directory of system32 like: c:\
         Try
 
-            ' intloc1 is the 1-based position of the first "\", so sDriver keeps the drive and its
-            ' backslash. For "C:\Windows\System32", intloc1 is 3 and sDriver is "C:\".
-            intloc1 = InStr(Environment.SystemDirectory, "\")
-            sDriver = Mid(Environment.SystemDirectory.Trim(), 1, intloc1)
-            If sDriver = "" Then sDriver = Environment.GetEnvironmentVariable("SystemDrive") & "\"
+            ' intPos is the 1-based position of the first "\", so sSystemDrive keeps the drive and
+            ' its backslash. For "C:\Windows\System32", intPos is 3 and sSystemDrive is "C:\".
+            intPos = InStr(Environment.SystemDirectory, "\")
+            sSystemDrive = Mid(Environment.SystemDirectory.Trim(), 1, intPos)
+            If sSystemDrive = "" Then sSystemDrive = Environment.GetEnvironmentVariable("SystemDrive") & "\"
 
             ' Collects the characters after the drive up to the next "\". This is the Windows
             ' folder name, "Windows" in the same example.
-            For intloc2 = intloc1 + 1 To Environment.SystemDirectory.Length
-                If Mid(Environment.SystemDirectory.Trim(), intloc2, 1) = "\" Then Exit For
-                strSystemFolder = strSystemFolder & Mid(Environment.SystemDirectory.Trim(), intloc2, 1)
+            For intNext = intPos + 1 To Environment.SystemDirectory.Length
+                If Mid(Environment.SystemDirectory.Trim(), intNext, 1) = "\" Then Exit For
+                strSystemFolder = strSystemFolder & Mid(Environment.SystemDirectory.Trim(), intNext, 1)
             Next
             ' Keys are compared in upper case, so callers may pass any casing. The Directory
             ' attribute of the uninstall XML is passed in here.
@@ -209,9 +209,9 @@ Module clsCommon
             If strDirectory = "" Then
                 GetFolderPath = ""
             Else
-                ' sDriver already ends with "\" and one more is appended, so callers add only a
-                ' file name. "LIVEDDM" gives "C:\PROGRAM FILES\LIVEDDM\".
-                GetFolderPath = sDriver + strDirectory + "\"
+                ' sSystemDrive already ends with "\" and one more is appended, so callers add only
+                ' a file name. "LIVEDDM" gives "C:\PROGRAM FILES\LIVEDDM\".
+                GetFolderPath = sSystemDrive + strDirectory + "\"
             End If
 
 

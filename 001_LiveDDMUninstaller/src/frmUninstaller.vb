@@ -25,8 +25,7 @@ Partial Public Class frmUninstaller
     End Sub
 
     Private Sub btCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btCancel.Click
-        ' 6 is the Yes result of MsgBox.
-        If MsgBox("Do you want to exit the uninstallation?", MsgBoxStyle.YesNo, "Live DDM Installer") = 6 Then
+        If MsgBox("Do you want to exit the uninstallation?", MsgBoxStyle.YesNo, "Live DDM Installer") = MsgBoxResult.Yes Then
             Application.Exit()
         End If
     End Sub
@@ -35,7 +34,7 @@ Partial Public Class frmUninstaller
         Dim intLoc As Integer
         Dim sdr As String
         ' Passed as _ServerorWS. With "0", entries with UpdateID 3 are skipped.
-        Dim snc As String = "0"
+        Dim sServerOrWS As String = "0"
         ' sdr is the system drive root, for example "C:\" for "C:\Windows\System32".
         intLoc = InStr(Environment.SystemDirectory.Trim, "\")
         sdr = Mid(Environment.SystemDirectory.Trim, 1, intLoc)
@@ -43,7 +42,7 @@ Partial Public Class frmUninstaller
         ' From here on, a failing step is skipped and the next one runs, so one locked file does
         ' not stop the rest.
         On Error Resume Next
-        If MsgBox("Are you sure to remove all LiveDDM files and Registries", MsgBoxStyle.YesNo) = 6 Then
+        If MsgBox("Are you sure to remove all LiveDDM files and Registries", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
 
 
             If Not System.IO.File.Exists(GetFolderPath("SYSTEM32") + "\liveddmupdateinfo4uninstall.xml") Then
@@ -55,7 +54,7 @@ Partial Public Class frmUninstaller
             Else
                 ' Runs before the program folder is deleted, because listed components are
                 ' unregistered from their own files, which must still exist.
-                UnInstallFiles(GetFolderPath("SYSTEM32"), "liveddmupdateinfo4uninstall.xml", snc)
+                UnInstallFiles(GetFolderPath("SYSTEM32"), "liveddmupdateinfo4uninstall.xml", sServerOrWS)
                 If System.IO.Directory.Exists(sdr + "Documents and Settings\All Users\Start Menu\programs\LiveDDM") Then
                     lbMessage.Items.Add("Delete the start Menu shortcuts")
                     System.IO.Directory.Delete(sdr + "Documents and Settings\All Users\Start Menu\programs\LiveDDM", True)
@@ -113,7 +112,6 @@ Partial Public Class frmUninstaller
         Dim _registerFlag As Boolean
         Dim _SystemFolderFlag As Boolean
         Dim _UpdateID As String
-        Dim i As Integer
         Try
             'Do not use validation=XMLValidation.ValidateSchema on the XmlTextReader
             myXmlTextReader = New XmlTextReader(_xmlFilePath.Trim & "\" & _xmlFileName.Trim)
@@ -121,7 +119,6 @@ Partial Public Class frmUninstaller
             myXmlTextReader.XmlResolver = Nothing
             registerKey = New clsRegistery()
             myXmlTextReader.WhitespaceHandling = WhitespaceHandling.None
-            i = 0
             While myXmlTextReader.Read
                 myXmlTextReader.MoveToContent()
                 If myXmlTextReader.GetAttribute("FileName") Is Nothing = False Then
@@ -190,7 +187,6 @@ Partial Public Class frmUninstaller
                         ' Other UpdateID values are ignored.
                         Case Else : Exit Select
                     End Select
-                    i = i + 1
                 End If
                 myXmlTextReader.MoveToNextAttribute()
             End While
