@@ -37,8 +37,8 @@ Public Class ServerInstallTests
         Directory.CreateDirectory(target)
         clsCommon.sLiveDDMBZ = False
         clsCommon.strInstanceName = instance
-        clsCommon.connStr1 = "uid=sa;pwd=" & form.txtPassword.Text & ";database=master;data source=" & instance
-        clsCommon.connStr2 = "uid=sa;pwd=" & form.txtPassword.Text & ";database=LiveDDM;connect timeout=30;data source=" & instance
+        clsCommon.connStrMaster = "uid=sa;pwd=" & form.txtPassword.Text & ";database=master;data source=" & instance
+        clsCommon.connStrLiveDDM = "uid=sa;pwd=" & form.txtPassword.Text & ";database=LiveDDM;connect timeout=30;data source=" & instance
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -101,7 +101,7 @@ Public Class ServerInstallTests
         Assert.True(clsCommon.sLiveDDMBZ)
         Assert.StartsWith("Cannot open backup device", boxes.Shown.Last())
         clsCommon.sLiveDDMBZ = False
-        clsCommon.connStr2 = clsCommon.connStr2.Replace("database=LiveDDM", "database=Missing")
+        clsCommon.connStrLiveDDM = clsCommon.connStrLiveDDM.Replace("database=LiveDDM", "database=Missing")
         verify.ExecuteSQLScript()
         Assert.True(clsCommon.sLiveDDMBZ)
         Assert.StartsWith("Cannot open database ""Missing""", boxes.Shown.Last())

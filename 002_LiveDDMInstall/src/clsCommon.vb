@@ -3,8 +3,8 @@ Module clsCommon
     Public strInstanceName As String
     Public strPWD As String
     Public connStr As String = "uid=updater;pwd=<password>;database=liveddmupdatewizard;Data source=updates.example,6970"
-    Public connStr1 As String
-    Public connStr2 As String
+    Public connStrMaster As String
+    Public connStrLiveDDM As String
     Public sInstallSQL As Boolean
     Public varChart As Boolean
     Public sLiveDDMBZ As Boolean
@@ -55,15 +55,15 @@ Module clsCommon
     Public Function GetFolderPath(ByVal path As String) As String
         Dim iPos As Integer
         Dim iNext As Integer
-        Dim iSystemDrive As Object = "c:\"
+        Dim sSystemDrive As Object = "c:\"
         Dim strOSFolder As String
         Dim sFolderPath As String = ""
         strOSFolder = ""
         Try
             ' iPos is the first backslash, so the drive part keeps its trailing backslash.
             iPos = InStr(Environment.SystemDirectory, "\")
-            iSystemDrive = Mid(System.Environment.SystemDirectory.Trim(), 1, iPos)
-            If iSystemDrive = "" Then iSystemDrive = Environment.GetEnvironmentVariable("SystemDrive") & "\"
+            sSystemDrive = Mid(System.Environment.SystemDirectory.Trim(), 1, iPos)
+            If sSystemDrive = "" Then sSystemDrive = Environment.GetEnvironmentVariable("SystemDrive") & "\"
             ' Collects the characters after the drive up to the next backslash, which is the
             ' Windows folder name.
             For iNext = (iPos + 1) To System.Environment.SystemDirectory().Length
@@ -156,7 +156,7 @@ Module clsCommon
             If sFolderPath = "" Then
                 Return ""
             Else
-                Return iSystemDrive + sFolderPath + "\"
+                Return sSystemDrive + sFolderPath + "\"
             End If
         Catch ex As Exception
             Throw New ArgumentException(ex.Message)

@@ -30,7 +30,7 @@ Public Class clsDBAccess
             _spName = Value
         End Set
     End Property
-    Public Property dbCOnnectionString()
+    Public Property dbConnectionString()
         Get
             Return _conn
         End Get

@@ -90,12 +90,8 @@ Public Class clsRegistery
     ''' ArgumentException.
     ''' </summary>
     Public Function DeleteRegisterKeyTree()
-        Dim objOpenkey As Microsoft.Win32.RegistryKey
         Try
             Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree(_sRegisterPath.Trim())
-            If objOpenkey IsNot Nothing Then
-                objOpenkey.Close()
-            End If
         Catch ex As Exception
             Throw New ArgumentException(ex.Message)
         End Try

@@ -54,7 +54,7 @@ Public Class clsVerify
                 strScript &= Trim(sr.ReadLine)
             Loop
             Dim cDBAccess As New clsDBAccess()
-            cDBAccess.dbCOnnectionString = clsCommon.connStr2
+            cDBAccess.dbConnectionString = clsCommon.connStrLiveDDM
             cDBAccess.sqlCommand = strScript
             cDBAccess.returnNoValuefromSQLCommand()
         Catch ex As Exception
@@ -68,7 +68,7 @@ Public Class clsVerify
     Public Function VerifyUser() As Boolean
         Try
             Dim cDBAccess As New clsDBAccess()
-            cDBAccess.dbCOnnectionString = clsCommon.connStr
+            cDBAccess.dbConnectionString = clsCommon.connStr
             ' Quotes are doubled so the ID stays one literal, and surrounding spaces are ignored.
             ' CustomerID must be set first, since Trim is called on it.
             cDBAccess.sqlCommand = "select count(*) from [authorization] where  clientid='" & _CustomerID.Trim.Replace("'", "''") & "'"
@@ -114,7 +114,7 @@ Public Class clsVerify
             sqlStr = sqlStr & "update [authorization] set value='" & Replace(_CustomerName, "'", "''") & "'  where name='ClientName' "
             ' With no WHERE clause, every officeinformation row gets this path and version.
             sqlStr = sqlStr & " update [officeinformation] set updatespath='" & Replace(clsCommon.varUpdatesPath, "'", "''") & "',newestliveddmversion='5.0.0' "
-            cDBAccess.dbCOnnectionString = clsCommon.connStr2
+            cDBAccess.dbConnectionString = clsCommon.connStrLiveDDM
             cDBAccess.sqlCommand = sqlStr
             ' All the statements go in one batch through one call.
             cDBAccess.returnNoValuefromSQLCommand()
@@ -210,7 +210,7 @@ Public Class clsVerify
             Dim cDBAccess As New clsDBAccess()
             Dim arrParams(,) As String
             cDBAccess.StoreProcedureName = "sp_attach_db"
-            cDBAccess.dbCOnnectionString = clsCommon.connStr1
+            cDBAccess.dbConnectionString = clsCommon.connStrMaster
             ' This is a 2x2 array of name/value rows. Row 0 is the database name and row 1 is the
             ' only file passed, the data file.
             ReDim arrParams(1, 1)
@@ -229,7 +229,7 @@ Public Class clsVerify
     Public Function RewriteDatabase(ByVal sDBName As String) As Boolean
         Try
             Dim cDBAccess As New clsDBAccess()
-            cDBAccess.dbCOnnectionString = clsCommon.connStr1
+            cDBAccess.dbConnectionString = clsCommon.connStrMaster
             ' "]" is doubled so the name stays inside the brackets.
             cDBAccess.sqlCommand = "drop database [" & Replace(sDBName, "]", "]]") & "]"
             If cDBAccess.returnNoValuefromSQLCommand = True Then
@@ -254,7 +254,7 @@ Public Class clsVerify
     Public Function VerifyLiveDDM(ByVal sDBName As String) As Boolean
         Try
             Dim cDBAccess As New clsDBAccess()
-            cDBAccess.dbCOnnectionString = clsCommon.connStr1
+            cDBAccess.dbConnectionString = clsCommon.connStrMaster
             cDBAccess.sqlCommand = "select count(*) from sysdatabases where name='" & Replace(sDBName, "'", "''") & "'"
             If cDBAccess.returnOneIntegerfromSQLCommand > 0 Then
                 Return True
@@ -294,18 +294,18 @@ Public Class clsVerify
             Dim shellObj As New WshShellClass
             Dim iIndex As Integer
             Dim sWorkingFolder As String
-            ' iIndex is the first backslash, so ustempDir is the system drive root, e.g.
+            ' iIndex is the first backslash, so sSystemDrive is the system drive root, e.g.
             ' "C:\Windows\system32" gives "C:\". sSaveDir and sTargetPath are relative to it, and
             ' sSaveDir must end in "\" because the name is appended directly.
             iIndex = InStr(Environment.SystemDirectory.Trim, "\")
-            Dim ustempDir As Object = Mid(Environment.SystemDirectory.Trim, 1, iIndex)
-            If ustempDir = "" Then ustempDir = Environment.GetEnvironmentVariable("SystemDrive") & "\"
-            If Not (Directory.Exists(ustempDir + sSaveDir)) Then Directory.CreateDirectory(ustempDir + sSaveDir)
-            objShortCutObject = shellObj.CreateShortcut(ustempDir + sSaveDir + shortcutName + ".lnk")
+            Dim sSystemDrive As Object = Mid(Environment.SystemDirectory.Trim, 1, iIndex)
+            If sSystemDrive = "" Then sSystemDrive = Environment.GetEnvironmentVariable("SystemDrive") & "\"
+            If Not (Directory.Exists(sSystemDrive + sSaveDir)) Then Directory.CreateDirectory(sSystemDrive + sSaveDir)
+            objShortCutObject = shellObj.CreateShortcut(sSystemDrive + sSaveDir + shortcutName + ".lnk")
             'Populate it with all the required information
-            objShortCutObject.TargetPath = ustempDir + sTargetPath
+            objShortCutObject.TargetPath = sSystemDrive + sTargetPath
             objShortCutObject.Description = sDesc
-            objShortCutObject.IconLocation = ustempDir + sTargetPath
+            objShortCutObject.IconLocation = sSystemDrive + sTargetPath
 
             ' This scans back to the last "\" and keeps it, e.g. "App\bin\x.exe" gives "App\bin\".
             iIndex = sTargetPath.Length
@@ -318,7 +318,7 @@ Public Class clsVerify
                 End If
             End While
 
-            objShortCutObject.WorkingDirectory = ustempDir + sWorkingFolder
+            objShortCutObject.WorkingDirectory = sSystemDrive + sWorkingFolder
             'Create the Short
             objShortCutObject.Save()
         Catch ex As Exception
@@ -344,7 +344,7 @@ Public Class clsVerify
     Public Sub RestoreLiveDDM(ByVal strPath_Source As String, ByVal strPath_Des As String, ByVal sDBName As String)
         Try
             Dim cDBAccess As New clsDBAccess()
-            cDBAccess.dbCOnnectionString = clsCommon.connStr1
+            cDBAccess.dbConnectionString = clsCommon.connStrMaster
             ' The backup's logical files must be named LiveDDM_dat and LiveDDM_log. strPath_Des
             ' needs a trailing separator, e.g. "D:\Data\" with "LiveDDM" gives
             ' "D:\Data\LiveDDM_dat". WITH REPLACE overwrites an existing database of that name.

@@ -183,7 +183,7 @@ Public Class frmCustInfo
                 If CheckInstance() = True Then
                     ' Set here so VerifyLiveDDM can query master; it is rebuilt below after a
                     ' possible new install.
-                    clsCommon.connStr1 = "uid=sa;pwd=" & clsCommon.strPWD & ";database=master;data source=" & clsCommon.strInstanceName
+                    clsCommon.connStrMaster = "uid=sa;pwd=" & clsCommon.strPWD & ";database=master;data source=" & clsCommon.strInstanceName
                     If v.VerifyLiveDDM(Mid(sTemp, 1, sTemp.Length - 4)) = True Then
                         If MsgBox("The database has existed in the instance,do you want to rewrite it?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                             v.RewriteDatabase(Mid(sTemp, 1, sTemp.Length - 4))
@@ -210,9 +210,10 @@ Public Class frmCustInfo
                 Me.Show()
                 Application.DoEvents()
 
-                clsCommon.connStr1 = "uid=sa;pwd=" & clsCommon.strPWD & ";database=master;data source=" & clsCommon.strInstanceName
-                ' connStr2 targets the restored database itself, with a 30-second connect timeout.
-                clsCommon.connStr2 = "uid=sa;pwd=" & clsCommon.strPWD & ";database=" & Mid(sTemp, 1, (sTemp.Length - 4)) & ";connect timeout=30;data source=" & clsCommon.strInstanceName
+                clsCommon.connStrMaster = "uid=sa;pwd=" & clsCommon.strPWD & ";database=master;data source=" & clsCommon.strInstanceName
+                ' connStrLiveDDM targets the restored database itself, with a 30-second connect
+                ' timeout.
+                clsCommon.connStrLiveDDM = "uid=sa;pwd=" & clsCommon.strPWD & ";database=" & Mid(sTemp, 1, (sTemp.Length - 4)) & ";connect timeout=30;data source=" & clsCommon.strInstanceName
 
                 'verify the database
                 lblWarning.Text = "   Restoring Database..."
