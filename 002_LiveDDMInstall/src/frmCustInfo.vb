@@ -20,7 +20,7 @@ Public Class frmCustInfo
     ''' The constants are the GetDriveType return codes; only Network is checked.
     ''' </summary>
     Private Declare Function GetDriveType Lib "kernel32" Alias "GetDriveTypeA" (ByVal nDrive As String) As Integer
-    Dim sTemp As String = "LiveDDM"
+    Dim sDBFileName As String = "LiveDDM"
     Const Unknown As Integer = 0
     Const NoRootDrive As Integer = 1
     Const Removable As Integer = 2
@@ -161,7 +161,7 @@ Public Class frmCustInfo
 
                 ' Holds "<name>.mdf"; the Mid calls below drop the last four characters, so
                 ' "Sales.mdf" gives "Sales".
-                sTemp = Trim(txtDBName.Text.Trim) & ".mdf"
+                sDBFileName = Trim(txtDBName.Text.Trim) & ".mdf"
                 ' A same-named .mdf already in the target folder stops the install rather than
                 ' being overwritten.
                 If v.VerifyFilesExists(txtTargetDir.Text.Trim & "\" & Trim(txtDBName.Text.Trim) & ".mdf") = True Then
@@ -184,9 +184,9 @@ Public Class frmCustInfo
                     ' Set here so VerifyLiveDDM can query master; it is rebuilt below after a
                     ' possible new install.
                     clsCommon.connStrMaster = "uid=sa;pwd=" & clsCommon.strPWD & ";database=master;data source=" & clsCommon.strInstanceName
-                    If v.VerifyLiveDDM(Mid(sTemp, 1, sTemp.Length - 4)) = True Then
+                    If v.VerifyLiveDDM(Mid(sDBFileName, 1, sDBFileName.Length - 4)) = True Then
                         If MsgBox("The database has existed in the instance,do you want to rewrite it?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
-                            v.RewriteDatabase(Mid(sTemp, 1, sTemp.Length - 4))
+                            v.RewriteDatabase(Mid(sDBFileName, 1, sDBFileName.Length - 4))
                         Else
                             'exit function if user doesn't accept the recommendation.
                             lblWarning.Text = ""
@@ -213,7 +213,7 @@ Public Class frmCustInfo
                 clsCommon.connStrMaster = "uid=sa;pwd=" & clsCommon.strPWD & ";database=master;data source=" & clsCommon.strInstanceName
                 ' connStrLiveDDM targets the restored database itself, with a 30-second connect
                 ' timeout.
-                clsCommon.connStrLiveDDM = "uid=sa;pwd=" & clsCommon.strPWD & ";database=" & Mid(sTemp, 1, (sTemp.Length - 4)) & ";connect timeout=30;data source=" & clsCommon.strInstanceName
+                clsCommon.connStrLiveDDM = "uid=sa;pwd=" & clsCommon.strPWD & ";database=" & Mid(sDBFileName, 1, (sDBFileName.Length - 4)) & ";connect timeout=30;data source=" & clsCommon.strInstanceName
 
                 'verify the database
                 lblWarning.Text = "   Restoring Database..."
@@ -226,7 +226,7 @@ Public Class frmCustInfo
                     End If
                 End If
 
-                v.RestoreLiveDDM(txtDatabaseName.Text.Trim, txtTargetDir.Text.Trim & "\", Mid(sTemp, 1, (sTemp.Length - 4)))
+                v.RestoreLiveDDM(txtDatabaseName.Text.Trim, txtTargetDir.Text.Trim & "\", Mid(sDBFileName, 1, (sDBFileName.Length - 4)))
                 Dim SS As New clsRegistery
                 ' sLiveDDMBZ is the failure flag set by the catch blocks; a failed restore or
                 ' instance install ends the run here, before any settings are written.
@@ -259,7 +259,7 @@ Public Class frmCustInfo
                 ' non-empty; a missing value counts as "None", which is non-empty.
                 If strOldCServer <> "" Or strOldCDB <> "" Then ' Old DB Exists...
                     strCServer = clsCommon.strInstanceName.Trim
-                    strCDB = Mid(sTemp, 1, (sTemp.Length - 4))
+                    strCDB = Mid(sDBFileName, 1, (sDBFileName.Length - 4))
                 End If
 
                 'We should ask the user if they want to replace the database information
@@ -300,10 +300,10 @@ Public Class frmCustInfo
                 Exit Sub
             End If
 
-            ' For "C:\Windows\system32", LOc is 3 and varSysDirDrive becomes "C:\", the root that
+            ' For "C:\Windows\system32", Loc is 3 and varSysDirDrive becomes "C:\", the root that
             ' "program files\..." is appended to.
-            Dim LOc% = InStr(Environment.SystemDirectory.Trim, "\")
-            Dim varSysDirDrive As String = Mid(Environment.SystemDirectory.Trim, 1, LOc)
+            Dim Loc% = InStr(Environment.SystemDirectory.Trim, "\")
+            Dim varSysDirDrive As String = Mid(Environment.SystemDirectory.Trim, 1, Loc)
             If varSysDirDrive = "" Then varSysDirDrive = Environment.GetEnvironmentVariable("SystemDrive") & "\"
             If UCase(Trim(cobOptions.Text)) = "SERVER" Then
                 If MsgBox("LiveDDM Successfully installed!Do you with to run the Update Wizard to get the most up to date version of LiveDDM?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
@@ -337,15 +337,14 @@ Public Class frmCustInfo
     ''' install an instance.
     ''' </summary>
     Public Function CheckInstance() As Boolean
-        Dim mI_1% = 0
-        Dim sTem$ = 0
+        Dim i% = 0
 
         If cobSQLServer.Items.Count = 0 Then
             Return False
         End If
 
-        For mI_1 = 0 To (cobSQLServer.Items.Count - 1)
-            If UCase(Trim(cobSQLServer.Text)) = UCase(Me.cobSQLServer.Items.Item(mI_1)) Or (Environment.MachineName.Trim & "\" & UCase(Trim(cobSQLServer.Text)) = UCase(Me.cobSQLServer.Items.Item(mI_1))) Then
+        For i = 0 To (cobSQLServer.Items.Count - 1)
+            If UCase(Trim(cobSQLServer.Text)) = UCase(Me.cobSQLServer.Items.Item(i)) Or (Environment.MachineName.Trim & "\" & UCase(Trim(cobSQLServer.Text)) = UCase(Me.cobSQLServer.Items.Item(i))) Then
                 Return True
             End If
         Next
@@ -499,10 +498,8 @@ Public Class frmCustInfo
     Public Sub LoadSQLServers()
         Dim SQLServers
         Dim sqlapp
-        Dim server$
         Dim i%
 
-        server = System.Environment.MachineName
         Try
             sqlapp = CreateObject("sqldmo.application")
             If sqlapp Is Nothing Then Exit Sub
@@ -543,16 +540,16 @@ Public Class frmCustInfo
     End Sub
 
     Public Sub InstallWorkstattion()
-        Dim ss$
+        Dim sServerOrWS$
 
         Try
 
             If UCase(Trim(cobOptions.Text)) = "SERVER" Then
-                ss = "1"
+                sServerOrWS = "1"
             Else
-                ss = "0"
+                sServerOrWS = "0"
             End If
-            InstallFiles(clsCommon.varStartPath & "\commonfiles\", "liveddmupdateinfo1.xml", ss)
+            InstallFiles(clsCommon.varStartPath & "\commonfiles\", "liveddmupdateinfo1.xml", sServerOrWS)
 
             Dim V As New clsVerify
             V.CreateShortCutFunc("LiveDDM", "program files\liveddm\Starter.exe", "Harbor Clinic Systems", "Documents and settings\all users\desktop\")
@@ -693,12 +690,12 @@ Public Class frmCustInfo
                                 'Lets make sure the file has no Read-Only attributes ... 
                                 File.SetAttributes((clsCommon.GetFolderPath(strAttrDirectory) & strAttrFilename), FileAttributes.Normal)
                                 'Now do version checking...
-                                Dim fvi As FileVersionInfo = FileVersionInfo.GetVersionInfo(_xmlFilePath & "\" & strAttrFilename)
-                                Dim fvi1 As FileVersionInfo = FileVersionInfo.GetVersionInfo(clsCommon.GetFolderPath(strAttrDirectory) & strAttrFilename)
+                                Dim fviPackaged As FileVersionInfo = FileVersionInfo.GetVersionInfo(_xmlFilePath & "\" & strAttrFilename)
+                                Dim fviInstalled As FileVersionInfo = FileVersionInfo.GetVersionInfo(clsCommon.GetFolderPath(strAttrDirectory) & strAttrFilename)
                                 'Lets make sure the current file being updated is less than this one ...
                                 ' All four parts are compared, and a packaged file with no version
                                 ' is always copied.
-                                If fvi.FileVersion = "" OrElse New Version(fvi1.FileMajorPart, fvi1.FileMinorPart, fvi1.FileBuildPart, fvi1.FilePrivatePart) < New Version(fvi.FileMajorPart, fvi.FileMinorPart, fvi.FileBuildPart, fvi.FilePrivatePart) Then
+                                If fviPackaged.FileVersion = "" OrElse New Version(fviInstalled.FileMajorPart, fviInstalled.FileMinorPart, fviInstalled.FileBuildPart, fviInstalled.FilePrivatePart) < New Version(fviPackaged.FileMajorPart, fviPackaged.FileMinorPart, fviPackaged.FileBuildPart, fviPackaged.FilePrivatePart) Then
                                     ' With c5 True, both the copy and the registration are
                                     ' skipped; c4 only matters when c5 is False.
                                     If bolAttrC5 = False Then
@@ -750,12 +747,12 @@ Public Class frmCustInfo
                                     'Lets make sure the file has no Read-Only attributes ... 
                                     File.SetAttributes((clsCommon.GetFolderPath(strAttrDirectory) & strAttrFilename), FileAttributes.Normal)
                                     'Now do version checking...
-                                    Dim fvi As FileVersionInfo = FileVersionInfo.GetVersionInfo(_xmlFilePath & "\" & strAttrFilename)
-                                    Dim fvi1 As FileVersionInfo = FileVersionInfo.GetVersionInfo(clsCommon.GetFolderPath(strAttrDirectory) & strAttrFilename)
+                                    Dim fviPackaged As FileVersionInfo = FileVersionInfo.GetVersionInfo(_xmlFilePath & "\" & strAttrFilename)
+                                    Dim fviInstalled As FileVersionInfo = FileVersionInfo.GetVersionInfo(clsCommon.GetFolderPath(strAttrDirectory) & strAttrFilename)
                                     'Lets make sure the current file being updated is less than this one ...
                                     ' All four parts are compared, and a packaged file with no
                                     ' version is always copied.
-                                    If fvi.FileVersion = "" OrElse New Version(fvi1.FileMajorPart, fvi1.FileMinorPart, fvi1.FileBuildPart, fvi1.FilePrivatePart) < New Version(fvi.FileMajorPart, fvi.FileMinorPart, fvi.FileBuildPart, fvi.FilePrivatePart) Then
+                                    If fviPackaged.FileVersion = "" OrElse New Version(fviInstalled.FileMajorPart, fviInstalled.FileMinorPart, fviInstalled.FileBuildPart, fviInstalled.FilePrivatePart) < New Version(fviPackaged.FileMajorPart, fviPackaged.FileMinorPart, fviPackaged.FileBuildPart, fviPackaged.FilePrivatePart) Then
                                         If bolAttrC5 = False Then
                                             File.Delete(clsCommon.GetFolderPath(strAttrDirectory) & strAttrFilename)
                                             File.Copy(_xmlFilePath & "\" & strAttrFilename, clsCommon.GetFolderPath(strAttrDirectory) & strAttrFilename)
@@ -845,10 +842,10 @@ Public Class frmCustInfo
                                 'Lets make sure the file has no Read-Only attributes ... 
                                 File.SetAttributes((clsCommon.GetFolderPath(strAttrDirectory) & strAttrFilename), FileAttributes.Normal)
                                 'Now do version checking...
-                                Dim fvi As FileVersionInfo = FileVersionInfo.GetVersionInfo(clsCommon.varStartPath & "\commonfiles\" & strAttrFilename)
-                                Dim fvi1 As FileVersionInfo = FileVersionInfo.GetVersionInfo(clsCommon.GetFolderPath(strAttrDirectory) & strAttrFilename)
+                                Dim fviPackaged As FileVersionInfo = FileVersionInfo.GetVersionInfo(clsCommon.varStartPath & "\commonfiles\" & strAttrFilename)
+                                Dim fviInstalled As FileVersionInfo = FileVersionInfo.GetVersionInfo(clsCommon.GetFolderPath(strAttrDirectory) & strAttrFilename)
                                 'Lets make sure the current file being updated is less than this one ...
-                                If New Version(fvi1.FileMajorPart, fvi1.FileMinorPart, fvi1.FileBuildPart, fvi1.FilePrivatePart) <= New Version(fvi.FileMajorPart, fvi.FileMinorPart, fvi.FileBuildPart, fvi.FilePrivatePart) Then
+                                If New Version(fviInstalled.FileMajorPart, fviInstalled.FileMinorPart, fviInstalled.FileBuildPart, fviInstalled.FilePrivatePart) <= New Version(fviPackaged.FileMajorPart, fviPackaged.FileMinorPart, fviPackaged.FileBuildPart, fviPackaged.FilePrivatePart) Then
                                     If bolAttrC5 = False Then
                                         File.Delete(clsCommon.GetFolderPath(strAttrDirectory) & strAttrFilename)
                                         File.Copy(clsCommon.varStartPath & "\commonfiles\" & strAttrFilename, clsCommon.GetFolderPath(strAttrDirectory) & strAttrFilename)
