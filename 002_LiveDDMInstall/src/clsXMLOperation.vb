@@ -31,7 +31,7 @@ Public Class clsXMLOperation
         End Set
     End Property
 
-    Public Property GetXMLFilePath() As Object
+    Public Property XMLFilePath() As Object
         Get
             Return _XMLFilePath
         End Get
@@ -43,7 +43,7 @@ Public Class clsXMLOperation
     Public Sub RegisterApplicationKey()
         Dim _UpdateXMLTag As XmlTextReader
         Try
-            ' The list is read from the folder given in GetXMLFilePath, and files listed in it are
+            ' The list is read from the folder given in XMLFilePath, and files listed in it are
             ' copied from that same folder.
             _UpdateXMLTag = New XmlTextReader(_XMLFilePath.Trim + "\" + _XMLFileName.Trim)
             ' With no resolver, external DTDs and entities named in the list are not fetched.
@@ -84,15 +84,15 @@ Public Class clsXMLOperation
                     Dim _UpdateFlag As String
                     Dim _FileName As String
                     Dim _FilePath As String
-                    Dim _UpdateType As Boolean
-                    Dim _DeleteUpdate As Boolean
+                    Dim _registerFlag As Boolean
+                    Dim _SystemFolderFlag As Boolean
                     _UpdateFlag = _UpdateXMLTag.GetAttribute("UpdateID")
                     _FileName = _UpdateXMLTag.GetAttribute("FileName")
                     _FilePath = _UpdateXMLTag.GetAttribute("Directory")
                     ' Option Strict Off converts the attribute text to Boolean. "True", "False" or
                     ' a number are accepted; other text raises an exception.
-                    _UpdateType = _UpdateXMLTag.GetAttribute("c4")
-                    _DeleteUpdate = _UpdateXMLTag.GetAttribute("c5")
+                    _registerFlag = _UpdateXMLTag.GetAttribute("c4")
+                    _SystemFolderFlag = _UpdateXMLTag.GetAttribute("c5")
 
                     Select Case _UpdateFlag
                         Case "0"
@@ -107,14 +107,14 @@ Public Class clsXMLOperation
                             If System.IO.File.Exists(clsCommon.GetFolderPath(_FilePath) + _FileName) Then
                                 ' When c5 is true, an existing file is kept. The delete comes
                                 ' first because File.Copy will not overwrite an existing file.
-                                If _DeleteUpdate = False Then
+                                If _SystemFolderFlag = False Then
                                     System.IO.File.Delete(clsCommon.GetFolderPath(_FilePath) + _FileName)
                                     System.IO.File.Copy(_XMLFilePath + "\" + _FileName, clsCommon.GetFolderPath(_FilePath) + _FileName)
                                 End If
                             Else
                                 System.IO.File.Copy(_XMLFilePath + "\" + _FileName, clsCommon.GetFolderPath(_FilePath) + _FileName)
                             End If
-                            If _UpdateType = True And _DeleteUpdate = False Then
+                            If _registerFlag = True And _SystemFolderFlag = False Then
                                 If System.IO.File.Exists(System.Environment.SystemDirectory.Trim + "\regsvr32.exe") Then
                                     ' The file is unregistered and then registered again, with no
                                     ' dialogs. The unregister run is waited for, so the register
@@ -137,14 +137,14 @@ Public Class clsXMLOperation
                             ' Type "3" entries are only applied when ServerOrWS is "1".
                             If _ServerorWS = "1" Then
                                 If System.IO.File.Exists(clsCommon.GetFolderPath(_FilePath) + _FileName) Then
-                                    If _DeleteUpdate = False Then
+                                    If _SystemFolderFlag = False Then
                                         System.IO.File.Delete(clsCommon.GetFolderPath(_FilePath) + _FileName)
                                         System.IO.File.Copy(_XMLFilePath + "\" + _FileName, clsCommon.GetFolderPath(_FilePath) + _FileName)
                                     End If
                                 Else
                                     System.IO.File.Copy(_XMLFilePath + "\" + _FileName, clsCommon.GetFolderPath(_FilePath) + _FileName)
                                 End If
-                                If _UpdateType = True And _DeleteUpdate = False Then
+                                If _registerFlag = True And _SystemFolderFlag = False Then
                                     If System.IO.File.Exists(System.Environment.SystemDirectory.Trim + "\regsvr32.exe") Then
                                         Shell(System.Environment.SystemDirectory.Trim + "\regsvr32.exe """ + clsCommon.GetFolderPath(_FilePath) + _FileName + """ -s -u", _
                                                 AppWinStyle.Hide, True)
@@ -159,7 +159,7 @@ Public Class clsXMLOperation
             End While
         Catch ex As Exception
             ' Any failure is raised again as an ArgumentException that carries only the message.
-            Throw New ArgumentException(ex.Message.ToString)
+            Throw New ArgumentException(ex.Message)
         Finally
             If _UpdateXMLTag IsNot Nothing Then _UpdateXMLTag.Close()
         End Try
