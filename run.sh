@@ -37,10 +37,10 @@ fi
 export SystemDrive=$top/run/drive MONO_REGISTRY_PATH=$top/run/hklm
 mkdir -p "$SystemDrive/SYSTEM32" "$MONO_REGISTRY_PATH/LocalMachine/software/microsoft/windows/currentversion/uninstall"
 if [ "$1" = uninstaller ]; then
-  exe=$top/001_LiveDDMUninstaller/src/bin/Debug/net48/LiveDDMUninstaller.exe
+  exe=$top/LiveDDMUninstaller/src/bin/Debug/net48/LiveDDMUninstaller.exe
   [ -f "$SystemDrive/SYSTEM32/LiveDDMUninstaller.exe" ] && exe=$SystemDrive/SYSTEM32/LiveDDMUninstaller.exe
   mono "$exe"
 else
   mono stubs/SqlServer/bin/Debug/net48/SqlServer.exe "$top/run/sql" 1433 LIVEDDM > "$work/sql.log" &
-  mono "$top/002_LiveDDMInstall/src/bin/Debug/net48/LiveDDMInstall.exe"
+  mono "$top/LiveDDMInstall/src/bin/Debug/net48/LiveDDMInstall.exe"
 fi
